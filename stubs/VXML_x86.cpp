@@ -157,6 +157,8 @@ static int process(Doc* d, S csd, S key, S keypwd, S outfile) {
     return out ? 0 : fail(d, 3, u"The file can't be written: " + text(outfile));
 }
 
+#define NOMINA u"cfdi:Complemento/nomina12:Nomina"
+
 extern "C" {
 
 Doc* VXML_NewW(S szVersion) {
@@ -237,6 +239,44 @@ void VXML_SetImpuestosInfo_cfdi40W(Doc* doc, S a, S b) {
 
 void VXML_AddTraslado_cfdi40W(Doc* doc, S Impuesto, S TipoFactor, S TasaOCuota, S Importe, S Base) {
     add(&doc->root, u"cfdi:Impuestos/cfdi:Traslados/cfdi:Traslado", true, u"Base Impuesto TipoFactor TasaOCuota Importe", {Base, Impuesto, TipoFactor, TasaOCuota, Importe});
+}
+
+
+void VXML_SetNomina12W(Doc* doc, S a, S b, S c, S d, S e, S f, S g, S h) {
+    add(&doc->root, NOMINA, false, u"xmlns:nomina12 Version TipoNomina FechaPago FechaInicialPago FechaFinalPago NumDiasPagados TotalPercepciones TotalDeducciones TotalOtrosPagos", {u"http://www.sat.gob.mx/nomina12", u"1.2", a, b, c, d, e, f, g, h});
+}
+
+void VXML_Nomina12SetEmisorW(Doc* doc, S a, S b, S c, S d, S e) {
+    Node* n = add(&doc->root, NOMINA u"/nomina12:Emisor", false, u"Curp RegistroPatronal RfcPatronOrigen", {a, b, c});
+    add(n, u"nomina12:EntidadSNCF", false, u"OrigenRecurso MontoRecursoPropio", {d, e});
+}
+
+void VXML_Nomina12SetReceptorW(Doc* doc, S a, S b, S c, S d, S e, S f, S g, S h, S i, S j, S k, S l, S m, S n, S o, S p, S q, S r) {
+    add(&doc->root, NOMINA u"/nomina12:Receptor", false, u"Curp NumSeguridadSocial FechaInicioRelLaboral Antigüedad TipoContrato Sindicalizado TipoJornada TipoRegimen NumEmpleado Departamento Puesto RiesgoPuesto PeriodicidadPago Banco CuentaBancaria SalarioBaseCotApor SalarioDiarioIntegrado ClaveEntFed", {a, b, c, d, e, f, g, h, i, j, k, l, m, n, o, p, q, r});
+}
+
+void VXML_Nomina12SetPercepcionesW(Doc* doc, S a, S b, S c, S d, S e) {
+    add(&doc->root, NOMINA u"/nomina12:Percepciones", false, u"TotalSueldos TotalSeparacionIndemnizacion TotalJubilacionPensionRetiro TotalGravado TotalExento", {a, b, c, d, e});
+}
+
+void VXML_Nomina12AddPercepcionW(Doc* doc, S a, S b, S c, S d, S e, S Dias, S TipoHoras, S HorasExtra, S ImportePagado, S ValorMercado, S PrecioAlOtorgarse) {
+    Node* n = add(&doc->root, NOMINA u"/nomina12:Percepciones/nomina12:Percepcion", true, u"TipoPercepcion Clave Concepto ImporteGravado ImporteExento", {a, b, c, d, e});
+    add(n, u"nomina12:AccionesOTitulos", true, u"ValorMercado PrecioAlOtorgarse", {ValorMercado, PrecioAlOtorgarse});
+    add(n, u"nomina12:HorasExtra", true, u"Dias TipoHoras HorasExtra ImportePagado", {Dias, TipoHoras, HorasExtra, ImportePagado});
+}
+
+void VXML_Nomina12SetDeduccionesW(Doc* doc, S a, S b) {
+    add(&doc->root, NOMINA u"/nomina12:Deducciones", false, u"TotalOtrasDeducciones TotalImpuestosRetenidos", {a, b});
+}
+
+void VXML_Nomina12AddDeduccionW(Doc* doc, S a, S b, S c, S d) {
+    add(&doc->root, NOMINA u"/nomina12:Deducciones/nomina12:Deduccion", true, u"TipoDeduccion Clave Concepto Importe", {a, b, c, d});
+}
+
+void VXML_Nomina12AddOtroPagoW(Doc* doc, S a, S b, S c, S d, S SubsidioCausado, S SaldoAFavor, S Year, S RemanenteSalFav) {
+    Node* n = add(&doc->root, NOMINA u"/nomina12:OtrosPagos/nomina12:OtroPago", true, u"TipoOtroPago Clave Concepto Importe", {a, b, c, d});
+    add(n, u"nomina12:SubsidioAlEmpleo", true, u"SubsidioCausado", {SubsidioCausado});
+    add(n, u"nomina12:CompensacionSaldosAFavor", true, u"SaldoAFavor Año RemanenteSalFav", {SaldoAFavor, Year, RemanenteSalFav});
 }
 
 }
