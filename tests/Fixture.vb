@@ -21,10 +21,10 @@ Public Module Fixture
     End Function
 
     Public Function Open(tipo As String, Optional log As String = Nothing, Optional emisor As Boolean = True) As IntPtr
-        Dim h = If(log Is Nothing, Wrappers.VXML_New("4.0"), Wrappers.VXML_NewWithLog("4.0", log))
-        Wrappers.VXML_SetComprobanteInfo_cfdi40(h, "A", "1", "2026-12-15T10:00:00", "01", "", "300.00", "", "MXN", Nothing, "348.00", tipo, "PUE", "64000", Nothing, "01")
-        Wrappers.VXML_SetReceptorInfo_cfdi40(h, "XAXX010101000", "PUBLICO EN GENERAL", "", "", "S01", "64000", "616")
-        If emisor Then Wrappers.VXML_SetEmisorInfo_cfdi40(h, "EKU9003173C9", "ESCUELA KEMPER URGATE", "601", "")
+        Dim h = If(log Is Nothing, VXML_New("4.0"), VXML_NewWithLog("4.0", log))
+        VXML_SetComprobanteInfo_cfdi40(h, "A", "1", "2026-12-15T10:00:00", "01", "", "300.00", "", "MXN", Nothing, "348.00", tipo, "PUE", "64000", Nothing, "01")
+        VXML_SetReceptorInfo_cfdi40(h, "XAXX010101000", "PUBLICO EN GENERAL", "", "", "S01", "64000", "616")
+        If emisor Then VXML_SetEmisorInfo_cfdi40(h, "EKU9003173C9", "ESCUELA KEMPER URGATE", "601", "")
         Return h
     End Function
 
@@ -35,19 +35,19 @@ Public Module Fixture
     ''' <summary>Seals the document into a new file and reads it back.</summary>
     Public Function Sealed(h As IntPtr) As XElement
         Dim file = NewFile()
-        Assert.Equal(0, Wrappers.VXML_ProcesaDocumento(h, Cer, Key, Password, file))
+        Assert.Equal(0, VXML_ProcesaDocumento(h, Cer, Key, Password, file))
         Return XDocument.Load(file).Root
     End Function
 
     ''' <summary>The cadena original that the design asks for, taken from the written document.</summary>
     Public Function CadenaOf(root As XElement) As String
         Dim values = From a In root.DescendantsAndSelf().Attributes()
-                     Where Not a.IsNamespaceDeclaration AndAlso a.Name.NamespaceName = "" AndAlso a.Name <> "Sello" AndAlso a.Name <> "Certificado"
+                     Where a.Name.NamespaceName = "" AndAlso a.Name <> "Sello" AndAlso a.Name <> "Certificado"
                      Select a.Value
         Return "||" & String.Join("|", values) & "||"
     End Function
 
     Public Function Value(h As IntPtr, code As Integer) As String
-        Return Marshal.PtrToStringUni(Wrappers.VXML_GetValue(h, code))
+        Return Marshal.PtrToStringUni(VXML_GetValue(h, code))
     End Function
 End Module
