@@ -217,7 +217,7 @@ void VXML_SetInformacionGlobal_cfdi40W(Doc* doc, S a, S b, S c) {
 void VXML_AddCfdiRelacionados_cfdi40W(Doc* doc, S TipoRelacion, S a, S b, S c, S d, S e, S f, S g, S h, S i, S j) {
     Node* n = add(doc, u"CfdiRelacionados", true, u"TipoRelacion", {TipoRelacion});
     for (S uuid : {a, b, c, d, e, f, g, h, i, j})
-        if (uuid && *uuid) add(n, u"CfdiRelacionado", true, u"UUID", {uuid});
+        add(n, u"CfdiRelacionado", true, u"UUID", {uuid});
 }
 
 void VXML_AddCfdiRelacionado_cfdi40W(Doc* doc, S UUID) {
